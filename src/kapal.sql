@@ -1,0 +1,14 @@
+CREATE DATABASE IF NOT EXISTS kapal;
+USE kapal;
+CREATE TABLE IF NOT EXISTS sms_outbox (
+  id_sms_outbox INT AUTO_INCREMENT PRIMARY KEY,
+  tujuan VARCHAR(20) NOT NULL,
+  pesan TEXT NOT NULL,
+  port VARCHAR(10) NOT NULL
+);
+CREATE TABLE IF NOT EXISTS sms_history (
+  tujuan VARCHAR(20) NOT NULL,
+  pesan TEXT NOT NULL,
+  port VARCHAR(10) NOT NULL,
+  tgl_input DATETIME NOT NULL
+);
