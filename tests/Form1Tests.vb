@@ -32,14 +32,7 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub StartAndStopTheModem()
-        StartModem("5")
-        Gateway.Konek()
-        Gateway.txtPort.Text = "5"
-        Raise(Gateway.btnKonek, "OnClick")
-        Assert.True(Gateway.btnKonek.Text = "Stop", String.Join("|", Boxes))
-        Assert.Equal("Connected...", Gateway.Text)
-        Assert.False(Gateway.txtPort.Enabled)
-        Assert.True(Gateway.Timer1.Enabled)
+        Connect("5")
         Raise(Gateway.Timer1, "OnTick")
         Raise(Gateway.btnKonek, "OnClick")
         Assert.Empty(Boxes)
@@ -89,8 +82,9 @@ Public Class Form1Tests
         Assert.Equal("0", Gateway.lblCount.Text)
     End Sub
 
-    ' Empties kapal, connects the form and starts it on port N with its modem stand-in; Timer1 is then
-    ' ticked by hand only. Returns the file where the stand-in writes what it got.
+    ' Empties kapal, connects the form and starts it on port N with its modem stand-in, checking what
+    ' Start shows. Timer1 fires by itself only inside a box's loop; the tests raise its ticks. Returns
+    ' the file where the stand-in writes what it got.
     Private Function Connect(port As String) As String
         Query("delete from sms_outbox")
         Query("delete from sms_history")
@@ -99,7 +93,9 @@ Public Class Form1Tests
         Gateway.txtPort.Text = port
         Raise(Gateway.btnKonek, "OnClick")
         Assert.True(Gateway.btnKonek.Text = "Stop", String.Join("|", Boxes))
-        Gateway.Timer1.Stop()
+        Assert.Equal("Connected...", Gateway.Text)
+        Assert.False(Gateway.txtPort.Enabled)
+        Assert.True(Gateway.Timer1.Enabled)
         Return got
     End Function
 
