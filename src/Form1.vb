@@ -91,9 +91,9 @@ Public Class Form1
                 ' The reader must be closed before the insert and delete run, because the
                 ' connection cannot run another command while a data reader is open on it.
                 DR.Close()
+                oGsmModem.SendSMS(HP, Pesan)
                 CMDInsert.ExecuteNonQuery()
                 CMDDelete.ExecuteNonQuery()
-                oGsmModem.SendSMS(HP, Pesan)
                 ' This counts only messages whose SendSMS call returned without throwing.
                 Count = Count + 1
                 lblCount.Text = Count & " Sent"

@@ -80,6 +80,9 @@ Public Class Form1Tests
         Raise(Gateway.Timer1, "OnTick")
         Assert.Contains("ERROR", Assert.Single(Boxes))
         Assert.Equal("0", Gateway.lblCount.Text)
+        ' The message that did not go out stays queued and is not logged as sent.
+        Assert.Equal({" kosong 8"}, Query("select concat_ws(' ', tujuan, pesan, port) from sms_outbox"))
+        Assert.Empty(Query("select tujuan from sms_history"))
     End Sub
 
     ' Empties kapal, connects the form and starts it on port N with its modem stand-in, checking what
