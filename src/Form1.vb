@@ -106,7 +106,10 @@ Public Class Form1
                 ProgressBar1.Value = 0
             End If
         Catch ex As Exception
+            ' No tick runs while the box is open, so a lasting error shows one box at a time.
+            Timer1.Enabled = False
             MsgBox(ex.Message)
+            Timer1.Enabled = True
         End Try
     End Sub
 

@@ -77,9 +77,11 @@ Public Class Form1Tests
     Public Sub ModemErrorShowsInABoxAndIsNotCounted()
         Connect("8")
         Query("insert into sms_outbox (tujuan, pesan, port) values (@p0, @p1, @p2)", "", "kosong", "8")
-        Raise(Gateway.Timer1, "OnTick")
+        ' The box stays open past Timer1's interval: no tick may open another on top of it.
+        Raise(Gateway.Timer1, "OnTick", 2500)
         Assert.Contains("ERROR", Assert.Single(Boxes))
         Assert.Equal("0", Gateway.lblCount.Text)
+        Assert.True(Gateway.Timer1.Enabled)
         ' The message that did not go out stays queued and is not logged as sent.
         Assert.Equal({" kosong 8"}, Query("select concat_ws(' ', tujuan, pesan, port) from sms_outbox"))
         Assert.Empty(Query("select tujuan from sms_history"))
@@ -113,12 +115,16 @@ Public Class Form1Tests
         Return got
     End Function
 
-    ' Raises a control's event through its protected On... method, closing and noting each message box meanwhile.
-    Private Sub Raise(target As Object, method As String)
-        Using closer As New Timer With {.Interval = 100}
+    ' Raises a control's event through its protected On... method, meanwhile closing and noting every
+    ' closeAfter ms each message box that is open.
+    Private Sub Raise(target As Object, method As String, Optional closeAfter As Integer = 100)
+        Using closer As New Timer With {.Interval = closeAfter}
             AddHandler closer.Tick,
                 Sub()
-                    For Each box In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
+                    Dim open = Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
+                    ' Boxes piled on boxes: Timer1 stops, else its ticks would open them faster than they close.
+                    If open.Count > 1 Then Gateway.Timer1.Enabled = False
+                    For Each box In open
                         Boxes.Add(box.Text & ": " & box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
                         box.Close()
                     Next
