@@ -9,10 +9,7 @@ Public Class Form1
     Sub Konek()
         If CN.State = ConnectionState.Closed Then
             Dim StrKoneksi As String
-            StrKoneksi = "server='localhost';" & _
-                            "user='root';" & _
-                            "pwd='';" & _
-                            "database='kapal';"
+            StrKoneksi = My.Settings.StrKoneksi
             Try
                 CN.ConnectionString = StrKoneksi
                 CN.Open()

@@ -43,6 +43,15 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+        
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("server='localhost';user='root';pwd='';database='kapal';")>  _
+        Public ReadOnly Property StrKoneksi() As String
+            Get
+                Return CType(Me("StrKoneksi"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 
