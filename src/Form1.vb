@@ -65,6 +65,11 @@ Public Class Form1
             Dim HP, Pesan, Port, ID_SMSOutbox As String
             ProgressBar1.Visible = True
             ProgressBar1.Value += 10
+            ' Steps go 10, 20 … 100, and the reset must come before the next tick so the value
+            ' never passes Maximum.
+            If ProgressBar1.Value = 100 Then
+                ProgressBar1.Value = 0
+            End If
             If CN.State <> ConnectionState.Open Then CN.Open()
             ' Only one queued row is handled per tick, so at the 1000 ms timer interval at most
             ' one message goes out each second.
@@ -97,11 +102,6 @@ Public Class Form1
             End If
             CMDReader.Dispose()
             CN.Close()
-            ' Steps go 10, 20 … 100, and the reset must come before the next tick so the value
-            ' never passes Maximum.
-            If ProgressBar1.Value = 100 Then
-                ProgressBar1.Value = 0
-            End If
         Catch ex As Exception
             ' No tick runs while the box is open, so a lasting error shows one box at a time.
             Timer1.Enabled = False
