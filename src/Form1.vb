@@ -103,6 +103,8 @@ Public Class Form1
             CMDReader.Dispose()
             CN.Close()
         Catch ex As Exception
+            ' Closing the connection closes a reader that the error left open, so the next tick can read.
+            CN.Close()
             ' No tick runs while the box is open, so a lasting error shows one box at a time.
             Timer1.Enabled = False
             MsgBox(ex.Message)
