@@ -8,10 +8,8 @@ Public Class Form1
 
     Sub Konek()
         If CN.State = ConnectionState.Closed Then
-            Dim StrKoneksi As String
-            StrKoneksi = My.Settings.StrKoneksi
             Try
-                CN.ConnectionString = StrKoneksi
+                CN.ConnectionString = My.Settings.StrKoneksi
                 CN.Open()
             Catch ex As Exception
                 MsgBox("Tidak terkoneksi ke database" & vbCrLf & " ERROR : " & ex.Message, MsgBoxStyle.Exclamation, "Error")
