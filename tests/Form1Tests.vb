@@ -1,4 +1,4 @@
-' The jobs of SMS Gateway through Form1 as the program joins it, behind the expiry check: Form1 is
+' Tests of SMS Gateway through Form1 as the program runs it, behind the expiry check: Form1 is
 ' created, not shown. Needs an X display, the MariaDB with kapal that .ci/run serves, socat and xdotool.
 Public Class Form1Tests
     Implements IDisposable
